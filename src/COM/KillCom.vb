@@ -12,7 +12,7 @@ Public Class KillCom
     End Sub
 
     Public Shared Sub Obj(ByVal obj As Object)
-        If (Not obj Is Nothing) Then
+        If (Not obj Is Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(obj) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
         End If
         obj = Nothing

@@ -175,7 +175,9 @@ Public Class PdfLib
             img1.SelectActiveFrame(Drawing.Imaging.FrameDimension.Page, page)
 
             'capture image frame
-            Dim pdfImage As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromGdiPlusImage(img1)
+            Dim frameStream As New System.IO.MemoryStream
+            img1.Save(frameStream, System.Drawing.Imaging.ImageFormat.Png)
+            Dim pdfImage As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromStream(frameStream)
 
             Dim pageOutput As PdfSharp.Pdf.PdfPage
 
@@ -183,12 +185,13 @@ Public Class PdfLib
             ' Page size in points comes from each frame's own pixel size and resolution. Example:
             ' 2480 px at 300 dpi is 8.267 in, which is 595.2 pt. Frames with different resolutions
             ' therefore give pages of different sizes.
-            pageOutput.Width = PdfSharp.Drawing.XUnit.FromInch(pdfImage.PixelWidth / pdfImage.HorizontalResolution)
-            pageOutput.Height = PdfSharp.Drawing.XUnit.FromInch(pdfImage.PixelHeight / pdfImage.VerticalResolution)
+            ' The frame's resolution is read from the frame itself: the PNG copy above loses it.
+            pageOutput.Width = PdfSharp.Drawing.XUnit.FromInch(img1.Width / img1.HorizontalResolution)
+            pageOutput.Height = PdfSharp.Drawing.XUnit.FromInch(img1.Height / img1.VerticalResolution)
 
             'save TIFF frame to PDF page
             Dim gfx As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pageOutput, PdfSharp.Drawing.XGraphicsPdfPageOptions.Append)
-            gfx.DrawImage(pdfImage, 0, 0)
+            gfx.DrawImage(pdfImage, 0, 0, pageOutput.Width.Point, pageOutput.Height.Point)
 
             gfx.Dispose()
             pdfImage.Dispose()
@@ -519,7 +522,7 @@ Public Class PdfLib
     ''' <param name="accoda">Se impostato a True accoda il tiff al ruffile.</param>
     ''' <remarks>Occorre eseguire il metodo GgPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
     Public Shared Sub TiffToPdf_GdPicture(ByVal tiffFileName As String, ByVal pdfPath As String, accoda As Boolean)
-        AppFX.Imaging.ImageHelper.TiffToPdf_GdPicture(tiffFileName, pdfPath, accoda)
+        TiffToPdf(tiffFileName, pdfPath, accoda)
     End Sub
 
     ''' <summary>
