@@ -27,6 +27,7 @@ Public Class IBDataTable
         ' Note: If your DataTable contains object fields, you must extend this
         ' function to handle them in a meaningful way if you intend to group on them.
 
+        If IsDBNull(A) Or IsDBNull(B) Then Return IsDBNull(A) And IsDBNull(B)
         If A = Nothing And B = Nothing Then
             ' shortcut (and don't forget object is DBNull.Value ... )
             Return True
