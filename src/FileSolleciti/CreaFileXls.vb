@@ -73,7 +73,40 @@ Public Class CreaFileXLS
     '                                   Metodi pubblici della classe
     '-------------------------------------------------------------------------------------------
     Public Sub Genera_XLS_From_TXT()
+        ' Il file di destinazione parte da una copia del modello, che resta com'e'
+        IO.File.Copy(iFileTemplate_XLS, iDestinazione_XLS, True)
+        Dim workbook As NPOI.HSSF.UserModel.HSSFWorkbook
+        Using template As New IO.FileStream(iDestinazione_XLS, IO.FileMode.Open, IO.FileAccess.Read)
+            workbook = New NPOI.HSSF.UserModel.HSSFWorkbook(template)
+        End Using
+        Dim foglio As NPOI.SS.UserModel.ISheet = workbook.GetSheetAt(0)
+        ' Le righe del TXT vanno sotto quelle che il modello ha gia'
+        Dim riga As Integer = If(foglio.PhysicalNumberOfRows = 0, 0, foglio.LastRowNum + 1)
 
+        Using esito As New EsitoFileXLS
+            esito.Avanzamento.Maximum = iTotaleRighe_TXT
+            esito.Avanzamento.Step = 1
+            esito.Show()
+            Dim lette As Integer = 0
+            ' Un record per riga, campi separati da tabulazione, un campo per cella
+            For Each record As String In IO.File.ReadLines(iFileOrigine_TXT)
+                Dim campi() As String = record.Split(ControlChars.Tab)
+                Dim rigaXLS As NPOI.SS.UserModel.IRow = foglio.CreateRow(riga)
+                For colonna As Integer = 0 To campi.Length - 1
+                    rigaXLS.CreateCell(colonna).SetCellValue(campi(colonna))
+                Next
+                riga += 1
+                lette += 1
+                esito.Avanzamento.PerformStep()
+                esito.Label1.Text = "Riga " & lette & " di " & iTotaleRighe_TXT
+                System.Windows.Forms.Application.DoEvents()
+            Next
+
+            Using destinazione As New IO.FileStream(iDestinazione_XLS, IO.FileMode.Create)
+                workbook.Write(destinazione)
+            End Using
+            esito.Close()
+        End Using
     End Sub
 End Class
 End Namespace
