@@ -81,7 +81,7 @@ Public Class CreaFileXLS
         End Using
         Dim foglio As NPOI.SS.UserModel.ISheet = workbook.GetSheetAt(0)
         ' Le righe del TXT vanno sotto quelle che il modello ha gia'
-        Dim riga As Integer = If(foglio.PhysicalNumberOfRows = 0, 0, foglio.LastRowNum + 1)
+        Dim primaRiga As Integer = If(foglio.PhysicalNumberOfRows = 0, 0, foglio.LastRowNum + 1)
 
         Using esito As New EsitoFileXLS
             esito.Avanzamento.Maximum = iTotaleRighe_TXT
@@ -91,11 +91,10 @@ Public Class CreaFileXLS
             ' Un record per riga, campi separati da tabulazione, un campo per cella
             For Each record As String In IO.File.ReadLines(iFileOrigine_TXT)
                 Dim campi() As String = record.Split(ControlChars.Tab)
-                Dim rigaXLS As NPOI.SS.UserModel.IRow = foglio.CreateRow(riga)
+                Dim rigaXLS As NPOI.SS.UserModel.IRow = foglio.CreateRow(primaRiga + lette)
                 For colonna As Integer = 0 To campi.Length - 1
                     rigaXLS.CreateCell(colonna).SetCellValue(campi(colonna))
                 Next
-                riga += 1
                 lette += 1
                 esito.Avanzamento.PerformStep()
                 esito.Label1.Text = "Riga " & lette & " di " & iTotaleRighe_TXT
