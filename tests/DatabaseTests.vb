@@ -87,7 +87,7 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub CreateForPervasive_RegistersTheSystemDSN_OnlyWithTheDriverInstalled()
+    Public Sub CreateForPervasive_RegistersTheSystemDSN_WithItsAttributes_OnlyWithTheDriverInstalled()
         Dim odbcIni As String = TestFiles.NewFolder
         Dim saved As String = Environment.GetEnvironmentVariable("ODBCSYSINI")
         Environment.SetEnvironmentVariable("ODBCSYSINI", odbcIni)
@@ -103,6 +103,10 @@ Public Class DatabaseTests
             Dim dsn() As String = File.ReadAllLines(Path.Combine(odbcIni, "odbc.ini")).Select(Function(line) line.Replace(" ", "")).ToArray
             Assert.Equal("[BSW]", dsn(0))
             Assert.Contains("Driver=PervasiveSoftwareODBC-32", dsn)
+            Assert.Contains("DDFPATH=C:\BSW\DDF", dsn)
+            Assert.Contains("DATAPATH=C:\BSW\DATI", dsn)
+            Assert.Contains("NULLENABLED=NO", dsn)
+            Assert.Contains("DATEFORMAT=MDY", dsn)
         Finally
             Environment.SetEnvironmentVariable("ODBCSYSINI", saved)
         End Try

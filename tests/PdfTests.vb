@@ -10,8 +10,13 @@ Public Class PdfTests
     End Function
 
     <Fact>
-    Public Sub ImagesToPDF_MakesOnePageAnImage_SizedFromItsResolution()
-        Dim images() As String = {TestFiles.Png(InFolder("a.png"), 200, 300), TestFiles.Jpeg(InFolder("b.jpg"), 300, 150, 150)}
+    Public Sub ImagesToPDF_MakesOnePageAnImage_SizedFromItsResolution_Or96Dpi()
+        ' Saved here, a GIF is indexed and a JPEG has no resolution.
+        Using picture As Drawing.Bitmap = TestFiles.LoadImage(TestFiles.Png(InFolder("c.png"), 300, 200))
+            picture.Save(InFolder("c.gif"), Drawing.Imaging.ImageFormat.Gif)
+            picture.Save(InFolder("d.jpg"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim images() As String = {TestFiles.Png(InFolder("a.png"), 200, 300), TestFiles.Jpeg(InFolder("b.jpg"), 300, 150, 150), InFolder("c.gif"), InFolder("d.jpg")}
         Dim pdf As String = InFolder("out.pdf")
 
         Call New PdfComLib().ImagesToPDF(images, pdf)
@@ -19,18 +24,29 @@ Public Class PdfTests
         Dim sizes = TestFiles.PageSizes(pdf)
         Assert.Equal(New Double() {150, 225, 0}, sizes(0))
         Assert.Equal(New Double() {144, 72, 0}, sizes(1))
-        Assert.Equal(2, sizes.Count)
+        Assert.Equal(New Double() {225, 150, 0}, sizes(2))
+        Assert.Equal(New Double() {225, 150, 0}, sizes(3))
+        Assert.Equal(4, sizes.Count)
+        Using page As Drawing.Bitmap = TestFiles.RenderPage(pdf, 3, 96)
+            Assert.True(page.GetPixel(5, 5).B < 60)
+            Assert.True(page.GetPixel(295, 195).B > 150)
+        End Using
     End Sub
 
     <Fact>
     Public Sub AppendImageToPdf_AddsAPageThatGrowsOnlyWhereTheImageIsLarger()
         Dim pdf As String = TestFiles.Pdf(InFolder("doc.pdf"), {100, 100})
 
-        PdfLib.AppendImageToPdf({TestFiles.Png(InFolder("wide.png"), 900, 300)}, pdf)
+        Using picture As Drawing.Bitmap = TestFiles.LoadImage(TestFiles.Png(InFolder("c.png"), 300, 200))
+            picture.Save(InFolder("c.gif"), Drawing.Imaging.ImageFormat.Gif)
+        End Using
+
+        PdfLib.AppendImageToPdf({TestFiles.Png(InFolder("wide.png"), 900, 300), InFolder("c.gif")}, pdf)
 
         Dim sizes = TestFiles.PageSizes(pdf)
         Assert.Equal(New Double() {100, 100, 0}, sizes(0))
         Assert.Equal(New Double() {675, 842, 0}, sizes(1))
+        Assert.Equal(New Double() {595, 842, 0}, sizes(2))
     End Sub
 
     <Fact>
@@ -88,9 +104,15 @@ Public Class PdfTests
     Public Sub TiffToPdf_Append_AddsTheFramesAfterTheExistingPages()
         Dim pdf As String = TestFiles.Pdf(InFolder("doc.pdf"), {100, 200})
 
-        PdfLib.TiffToPdf(TestFiles.Tiff(InFolder("scan.tif"), {300, 200, 100}, {200, 300, 100}), pdf, True)
+        ' Saved here, a TIFF has no resolution: its page is sized at 96 dpi.
+        Using picture As Drawing.Bitmap = TestFiles.LoadImage(TestFiles.Png(InFolder("c.png"), 300, 200))
+            picture.Save(InFolder("plain.tif"), Drawing.Imaging.ImageFormat.Tiff)
+        End Using
 
-        Assert.Equal({100.0, 216.0, 144.0}, TestFiles.PageSizes(pdf).Select(Function(size) size(0)))
+        PdfLib.TiffToPdf(TestFiles.Tiff(InFolder("scan.tif"), {300, 200, 100}, {200, 300, 100}), pdf, True)
+        PdfLib.TiffToPdf(InFolder("plain.tif"), pdf, True)
+
+        Assert.Equal({100.0, 216.0, 144.0, 225.0}, TestFiles.PageSizes(pdf).Select(Function(size) size(0)))
     End Sub
 
     <Fact>

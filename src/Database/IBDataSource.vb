@@ -28,8 +28,8 @@ Public Class IBDataSource
 
         'Let's define the connection string for the PSQL (Pervasive) ODBC driver
         Driver = "Pervasive Software ODBC-32"
-        ' Attributes are key=value pairs, each ending in Chr(0); the string terminator added in
-        ' marshalling gives the closing double null.
+        ' Attributes are key=value pairs, each ending in Chr(0); one more Chr(0), added in the call,
+        ' closes the list. They go as bytes: Mono would cut a String at its first Chr(0).
         Attributes = "DSN=" & data_source_name & Chr(0)
         Attributes = Attributes & "DESCRIPTION=Pervasive Software ODBC Interface" & Chr(0)
         Attributes = Attributes & "DDFPATH=" & DDF_path & Chr(0)
@@ -40,7 +40,7 @@ Public Class IBDataSource
         ' il datefromat NON deve essere messo a UK, ma deve essere usata l'impostazione predefinita (MDY)
         Attributes = Attributes & "DATEFORMAT=MDY" & Chr(0)
         'Let's make the call
-        If SQLConfigDataSource(0, ODBC_ADD_SYS_DSN, Driver, Attributes) Then
+        If SQLConfigDataSource(0, ODBC_ADD_SYS_DSN, Driver, System.Text.Encoding.Default.GetBytes(Attributes & Chr(0))) Then
             'Success!!! 
             Return True
         Else
@@ -52,7 +52,7 @@ Public Class IBDataSource
     ''' <summary>
     ''' hwndParent 0 shows no dialog, so the call runs without prompting.
     ''' </summary>
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
+    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As Byte()) As Integer
 
 End Class
 End Namespace

@@ -186,8 +186,9 @@ Public Class PdfLib
             ' 2480 px at 300 dpi is 8.267 in, which is 595.2 pt. Frames with different resolutions
             ' therefore give pages of different sizes.
             ' The frame's resolution is read from the frame itself: the PNG copy above loses it.
-            pageOutput.Width = PdfSharp.Drawing.XUnit.FromInch(img1.Width / img1.HorizontalResolution)
-            pageOutput.Height = PdfSharp.Drawing.XUnit.FromInch(img1.Height / img1.VerticalResolution)
+            ' A frame without one (0 dpi under libgdiplus) is taken at 96 dpi, as on Windows.
+            pageOutput.Width = PdfSharp.Drawing.XUnit.FromInch(img1.Width / If(img1.HorizontalResolution = 0, 96, img1.HorizontalResolution))
+            pageOutput.Height = PdfSharp.Drawing.XUnit.FromInch(img1.Height / If(img1.VerticalResolution = 0, 96, img1.VerticalResolution))
 
             'save TIFF frame to PDF page
             Dim gfx As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pageOutput, PdfSharp.Drawing.XGraphicsPdfPageOptions.Append)
@@ -278,7 +279,7 @@ Public Class PdfLib
                 pdfDocument.Pages.Add(New PdfSharp.Pdf.PdfPage())
                 Dim idx As Integer = pdfDocument.Pages.Count - 1
                 Dim xGraph As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pdfDocument.Pages((idx)))
-                xImage = PdfSharp.Drawing.XImage.FromFile(imgPath)
+                xImage = AppFX.Imaging.ImageHelper.LoadXImage(imgPath)
                 ' The new page keeps its default size unless the image is larger, and it only
                 ' grows, one dimension at a time. The image is drawn at its own size from the
                 ' top-left corner, so a smaller image leaves blank space on the page.

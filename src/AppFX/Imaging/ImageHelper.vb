@@ -27,7 +27,7 @@ Public Class ImageHelper
     Public Shared Sub ImagesToPDF(imagesPath() As String, pdfPath As String)
         Using document As New PdfSharp.Pdf.PdfDocument
             For Each imagePath As String In imagesPath
-                Using image As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromFile(imagePath)
+                Using image As PdfSharp.Drawing.XImage = LoadXImage(imagePath)
                     Dim page As PdfSharp.Pdf.PdfPage = document.AddPage
                     page.Width = PdfSharp.Drawing.XUnit.FromPoint(image.PointWidth)
                     page.Height = PdfSharp.Drawing.XUnit.FromPoint(image.PointHeight)
@@ -39,6 +39,26 @@ Public Class ImageHelper
             document.Save(pdfPath)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' L'immagine (o il PDF) del file per PDFsharp. Un'immagine a tavolozza o senza risoluzione passa
+    ''' a colori veri attraverso un PNG, quindi a 96 dpi: libgdiplus la legge a 0 dpi e PDFsharp non
+    ''' disegna le bitmap indicizzate.
+    ''' </summary>
+    Public Shared Function LoadXImage(imagePath As String) As PdfSharp.Drawing.XImage
+        If PdfSharp.Pdf.IO.PdfReader.TestPdfFile(imagePath) = 0 Then
+            Using bmp As New Bitmap(imagePath)
+                If bmp.HorizontalResolution = 0 OrElse bmp.VerticalResolution = 0 OrElse (bmp.PixelFormat And PixelFormat.Indexed) <> 0 Then
+                    Dim stream As New MemoryStream
+                    Using trueColour As New Bitmap(bmp)
+                        trueColour.Save(stream, ImageFormat.Png)
+                    End Using
+                    Return PdfSharp.Drawing.XImage.FromStream(stream)
+                End If
+            End Using
+        End If
+        Return PdfSharp.Drawing.XImage.FromFile(imagePath)
+    End Function
 
     ''' <summary>
     ''' Unisce i PDF nell'ordine dato in un nuovo file.
