@@ -7,7 +7,8 @@ Public Class DatabaseTests
     Implements IDisposable
 
     Private ReadOnly folder As String = TestFiles.NewFolder
-    Private ReadOnly connection As New OdbcConnection("Driver=SQLite3;Database=" & Path.Combine(TestFiles.NewFolder, "gestionale.db"))
+    ' StepAPI reads the rows one at a time, as a server cursor does: a reader left open keeps its table busy.
+    Private ReadOnly connection As New OdbcConnection("Driver=SQLite3;StepAPI=1;Database=" & Path.Combine(TestFiles.NewFolder, "gestionale.db"))
 
     Public Sub New()
         connection.Open()
@@ -37,6 +38,8 @@ Public Class DatabaseTests
         Assert.Equal("Bianchi ", query.getFieldValue(connection, "SELECT NOME FROM CLIENTI WHERE CODICE > 1 ORDER BY CODICE", "NOME"))
         Assert.Equal(DBNull.Value, query.getFieldValue(connection, "SELECT CITTA FROM CLIENTI WHERE CODICE = 2", "CITTA"))
         Assert.Null(query.getFieldValue(connection, "SELECT NOME FROM CLIENTI WHERE CODICE = 9", "NOME"))
+        Call New IBTable().drop(connection, "CLIENTI")
+        Assert.False(New IBTable().exists(connection, "CLIENTI"))
     End Sub
 
     <Fact>
@@ -49,10 +52,10 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub GetDataTable_WithoutTheBlankRow()
-        Dim table As DataTable = New IBQuery().getDataTable(connection, "SELECT NOME, CITTA FROM CLIENTI WHERE CITTA IS NOT NULL ORDER BY CODICE", "CLIENTI", {"NOME", "CITTA"}, False)
+    Public Sub GetDataTable_WithoutTheBlankRow_KeepsNulls()
+        Dim table As DataTable = New IBQuery().getDataTable(connection, "SELECT NOME, CITTA FROM CLIENTI ORDER BY CODICE", "CLIENTI", {"NOME", "CITTA"}, False)
 
-        Assert.Equal({"Roma", "Roma"}, table.Rows.Cast(Of DataRow).Select(Function(row) row("CITTA")))
+        Assert.Equal({"Roma", DBNull.Value, "Roma"}, table.Rows.Cast(Of DataRow).Select(Function(row) row("CITTA")))
     End Sub
 
     <Fact>

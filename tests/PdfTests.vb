@@ -175,14 +175,20 @@ Public Class PdfTests
     End Sub
 
     <Fact>
-    Public Sub InserisciTestoInfondo_WritesTheFooterOnEveryPage()
+    Public Sub InserisciTestoInfondo_WritesTheFooterOnEveryPage_OnAWhiteStrip()
         TestFiles.UseDejaVuFonts()
-        Dim pdf As String = TestFiles.Pdf(InFolder("doc.pdf"), {595, 842}, {842, 595})
+        Dim pdf As String = InFolder("doc.pdf")
+        PdfLib.ImagesToPDF({TestFiles.Png(InFolder("a.png"), 400, 300), TestFiles.Png(InFolder("b.png"), 300, 400)}, pdf)
 
         PdfLib.InserisciTestoInfondo(pdf, "Pagina di prova", "Arial", 10, True)
 
         Dim text As String = TestFiles.PdfText(pdf)
         Assert.Equal(2, text.Split({"Pagina di prova"}, StringSplitOptions.None).Length - 1)
+        ' The 300 x 225 pt page is filled by the image; the footer's 20 pt strip is white.
+        Using page As Drawing.Bitmap = TestFiles.RenderPage(pdf, 1, 72)
+            Assert.Equal(Drawing.Color.White.ToArgb, page.GetPixel(275, 222).ToArgb)
+            Assert.Equal(Drawing.Color.SteelBlue.ToArgb, page.GetPixel(275, 200).ToArgb)
+        End Using
     End Sub
 
     <Fact>

@@ -15,10 +15,9 @@ Public Class IBQuery
     Public Function getFieldValue(ByVal ODBC_connection As System.Data.Odbc.OdbcConnection, ByVal query_sql As String, ByVal field As String) As Object
 
         ' creare un comando 
-        Dim query_comand As New System.Data.Odbc.OdbcCommand(query_sql, ODBC_connection)
+        Using query_comand As New System.Data.Odbc.OdbcCommand(query_sql, ODBC_connection)
         ' eseguirlo
-        Dim reader As System.Data.Odbc.OdbcDataReader
-        reader = query_comand.ExecuteReader()
+        Using reader As System.Data.Odbc.OdbcDataReader = query_comand.ExecuteReader()
         ' leggere i valori
         If reader.Read Then
             ' GetOrdinal throws when field is not a column of the result.
@@ -26,6 +25,8 @@ Public Class IBQuery
         Else
             Return Nothing
         End If
+        End Using
+        End Using
     End Function
 
     ''' <summary>
@@ -45,7 +46,7 @@ Public Class IBQuery
         ' Eseguo il TRIM sui campi da formattare
         For Each record As DataRow In records_table.Rows
             For Each format_field In fields_to_format
-                record(format_field) = Trim(record(format_field))
+                If Not IsDBNull(record(format_field)) Then record(format_field) = Trim(record(format_field))
             Next
         Next
 

@@ -103,6 +103,7 @@ Public NotInheritable Class SmtpMail
         If Not Me.disposedValue Then
             If disposing Then
                 _MailDoc.Dispose()
+                _Client.Dispose()
             End If
         End If
         Me.disposedValue = True

@@ -414,9 +414,10 @@ Public Class PdfLib
                 'Posizione del rettangolo
                 layoutRectangle.X = 20
                 ' There is a 20 pt margin on the left, the right and above the bottom edge. On a
-                ' 595 x 842 page this gives X 20, Y 822 and Width 555.
+                ' 595 x 842 page this gives X 20, Y 822, Width 555 and Height 20, down to the edge.
                 layoutRectangle.Y = page.Height.Point - 20
                 layoutRectangle.Width = page.Width.Point - 40
+                layoutRectangle.Height = 20
                 'Disegno il rettangolo di scrittura
                 gfx.DrawRectangle(PdfSharp.Drawing.XBrushes.White, layoutRectangle)
 
@@ -648,6 +649,7 @@ Public Class PdfLib
         Dim ret As Integer
         Dim rotation, newRotation As Integer
         Dim pageHeight, pageWidth As Integer
+        Try
         ret = QPL.UnlockKey(DEBENU_LICENSEKEY)
         ' If UnlockKey does not return 1, nothing is loaded or saved, no error is raised, and
         ' pdfFileDestinazione is not written.
@@ -774,7 +776,9 @@ Public Class PdfLib
             ManageReturnValue_Debenu(QPL, ret)
 
         End If
+        Finally
         COM.KillCom.Obj(QPL)
+        End Try
     End Sub
 
     ''' <summary>
@@ -806,6 +810,7 @@ Public Class PdfLib
         ' Create a new QPDF Library component.
         Dim QPL As New DebenuPDFLibraryAX1015.PDFLibrary
 
+        Try
         ' Unlock the Qpdf Library if this is the demo verion.
         ret = QPL.UnlockKey(DEBENU_LICENSEKEY)
         ' If UnlockKey does not return 1, no PDF is produced and no error is raised.
@@ -840,6 +845,8 @@ Public Class PdfLib
 
                     ' Add this image to the PDF page.
                     ret = QPL.AddImageFromFile(imagePath, -1 * p)
+                    ' The result is the new image's ID, 0 when the image could not be read.
+                    If ret = 0 Then ManageReturnValue_Debenu(QPL, ret)
 
                     ' Square images count as portrait. 842 x 595 pt is A4 at 72 pt per inch. The
                     ' image is stretched to fill the whole page, so its aspect ratio is not kept:
@@ -870,11 +877,14 @@ Public Class PdfLib
             Next
             If accoda Then
                 ' GetTempFileName creates an empty file on disk. The PDF is written to that name
-                ' with ".pdf" appended, so it is a separate file.
-                Dim tempPath As String = IO.Path.GetTempFileName & ".pdf"
+                ' with ".pdf" appended, so it is a separate file. Both are deleted after the merge.
+                Dim tempFile As String = IO.Path.GetTempFileName
+                Dim tempPath As String = tempFile & ".pdf"
                 ret = QPL.SaveToFile(tempPath)
                 ' Concatena file elaborati
                 ConcatenaPdf_Debenu(New String() {pdfPath, tempPath}, pdfPath)
+                IO.File.Delete(tempPath)
+                IO.File.Delete(tempFile)
             Else
                 ' Save the PDF document.
                 ret = QPL.SaveToFile(pdfPath)
@@ -885,7 +895,9 @@ Public Class PdfLib
 
         End If
 
+        Finally
         COM.KillCom.Obj(QPL)
+        End Try
     End Sub
 
     ''' <summary>
@@ -900,6 +912,7 @@ Public Class PdfLib
         Dim pdfPathFile As String
         Dim QPL As New DebenuPDFLibraryAX1015.PDFLibrary
 
+        Try
         Dim ret As Integer = QPL.UnlockKey(DEBENU_LICENSEKEY)
         If ret = 1 Then 'Is returns '1' then the demo key was correctly unlocked.
             For Each pdfPathFile In pdfsPath
@@ -913,11 +926,14 @@ Public Class PdfLib
                 QPL.AddToFileList(strListName, pdfPathFile)
             Next
             ' merge files into destination file
-            QPL.MergeFileList(strListName, pdfPath)
+            ret = QPL.MergeFileList(strListName, pdfPath)
             ' Clear the internal file list named 'FilesToMerge'.
             QPL.ClearFileList(strListName)
+            ManageReturnValue_Debenu(QPL, ret)
         End If
+        Finally
         COM.KillCom.Obj(QPL)
+        End Try
 
     End Sub
 
@@ -951,6 +967,7 @@ Public Class PdfLib
         Dim QPL As New DebenuPDFLibraryAX1015.PDFLibrary
         Dim listaImmagini As New List(Of String)
 
+        Try
         ret = QPL.UnlockKey(DEBENU_LICENSEKEY)
         ' If UnlockKey does not return 1, the method returns an empty array.
         If ret = 1 Then 'Is returns '1' then the demo key was correctly unlocked.
@@ -1033,8 +1050,10 @@ Public Class PdfLib
 
         End If
 
+        Finally
         ' Release the Qpdf object.
         COM.KillCom.Obj(QPL)
+        End Try
 
         ' The array is empty when the unlock failed.
         Return listaImmagini.ToArray
@@ -1070,7 +1089,8 @@ Public Class PdfLib
             ManageReturnValue_Debenu(QPL, ret)
 
             ' Laod the PDF.
-            QPL.LoadFromFile(pdfFile, "")
+            ret = QPL.LoadFromFile(pdfFile, "")
+            ManageReturnValue_Debenu(QPL, ret)
 
             ' Scale PDF file
             QPL.SetOrigin(1)
@@ -1129,7 +1149,8 @@ Public Class PdfLib
             ManageReturnValue_Debenu(QPL, ret)
 
             ' Laod the PDF.
-            QPL.LoadFromFile(pdfFile, "")
+            ret = QPL.LoadFromFile(pdfFile, "")
+            ManageReturnValue_Debenu(QPL, ret)
 
             ' Set the PDF origin to top left.
             QPL.SetOrigin(1)
@@ -1192,8 +1213,9 @@ Public Class PdfLib
 
             ' Test to see if font was added to document.
             If (fontID = 0) Then
-                ' Could not be added so instead use the standard Helvetica font.
-                SetFont(QPL, "Helvetica", 12)
+                ' Could not be added so instead use the standard Helvetica font, unless Helvetica
+                ' itself is the font that could not be added.
+                If Not String.Equals(fontName, "Helvetica", StringComparison.InvariantCultureIgnoreCase) Then SetFont(QPL, "Helvetica", 12)
             Else
                 ' Set the current font to the newly added font.
                 QPL.SelectFont(fontID)
