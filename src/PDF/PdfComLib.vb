@@ -2,11 +2,10 @@ Option Strict Off
 
 Namespace PDF
 ''' <summary>
-''' These three GUIDs identify the class, its COM interface and its events interface to COM clients.
-''' They must match the constants below, and changing them breaks clients already registered against
-''' them.
+''' The three GUIDs below identify the class, its COM interface and its events interface to COM
+''' clients; changing them breaks clients already registered against them.
 ''' </summary>
-<Microsoft.VisualBasic.ComClass("594d9db7-9f87-4ec6-a133-7502a9254c11", "afa2ea67-86ca-45c0-b9a9-3190d0a4bfe1", "a654396c-7749-4baf-a02b-43de62074484")>
+<Microsoft.VisualBasic.ComClass(PdfComLib.ClassId, PdfComLib.InterfaceId, PdfComLib.EventsId)>
 Public Class PdfComLib
     Public Const ClassId As String = "594d9db7-9f87-4ec6-a133-7502a9254c11"
 
