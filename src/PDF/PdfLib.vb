@@ -511,9 +511,9 @@ Public Class PdfLib
 
 #Region "GdPicture"
 
-    ''' <remarks>Occorre eseguire il metodo GgPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
+    ''' <remarks>Occorre eseguire il metodo GdPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
     Private Shared Sub InizializzaGdPicture()
-        AppFX.Imaging.GgPictureHelper.RegisterKey()
+        AppFX.Imaging.GdPictureHelper.RegisterKey()
     End Sub
 
     ''' <summary>
@@ -522,7 +522,7 @@ Public Class PdfLib
     ''' <param name="tiffFileName"> Percorso file TIFF</param>
     ''' <param name="pdfPath"> Percorso file PDF di destinazione</param>
     ''' <param name="accoda">Se impostato a True accoda il tiff al ruffile.</param>
-    ''' <remarks>Occorre eseguire il metodo GgPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
+    ''' <remarks>Occorre eseguire il metodo GdPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
     Public Shared Sub TiffToPdf_GdPicture(ByVal tiffFileName As String, ByVal pdfPath As String, accoda As Boolean)
         TiffToPdf(tiffFileName, pdfPath, accoda)
     End Sub
@@ -587,7 +587,7 @@ Public Class PdfLib
     ''' <para>I file verranno salvati con il formato [nome file pdf]_00001.[estensione formato immagine]</para> 
     ''' <para>es: test.pdf diventerà test_00001.gif</para></param>
     ''' <returns> Array stringa con elenco dei percorsi delle immagini create</returns>
-    ''' <remarks>Occorre eseguire il metodo GgPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
+    ''' <remarks>Occorre eseguire il metodo GdPictureHelper.RegisterDeveloperInfo di AppFXNet prima di utilizzare le funzioni di questo modulo</remarks>
     Public Shared Function PdfToImages_GdPicture(pdfPath As String,
                                   orientamento As EnOrientamento,
                                   formato As EnFormatoImmagine,

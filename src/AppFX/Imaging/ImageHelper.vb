@@ -135,7 +135,7 @@ End Class
 ''' <summary>
 ''' Registrazione della licenza GdPicture.
 ''' </summary>
-Public Class GgPictureHelper
+Public Class GdPictureHelper
     Public Shared Sub RegisterKey()
         ' GdPicture is not in this build and it has no key here: nothing is registered.
     End Sub
