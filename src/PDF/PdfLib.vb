@@ -278,13 +278,13 @@ Public Class PdfLib
             For Each imgPath As String In imagePath
                 pdfDocument.Pages.Add(New PdfSharp.Pdf.PdfPage())
                 Dim idx As Integer = pdfDocument.Pages.Count - 1
-                Dim xGraph As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pdfDocument.Pages((idx)))
+                Dim xGraph As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pdfDocument.Pages(idx))
                 xImage = AppFX.Imaging.ImageHelper.LoadXImage(imgPath)
                 ' The new page keeps its default size unless the image is larger, and it only
                 ' grows, one dimension at a time. The image is drawn at its own size from the
                 ' top-left corner, so a smaller image leaves blank space on the page.
-                If pdfDocument.Pages((idx)).Width.Point < xImage.Size.Width Then pdfDocument.Pages((idx)).Width = PdfSharp.Drawing.XUnit.FromPoint(xImage.Size.Width)
-                If pdfDocument.Pages((idx)).Height.Point < xImage.Size.Height Then pdfDocument.Pages((idx)).Height = PdfSharp.Drawing.XUnit.FromPoint(xImage.Size.Height)
+                If pdfDocument.Pages(idx).Width.Point < xImage.Size.Width Then pdfDocument.Pages(idx).Width = PdfSharp.Drawing.XUnit.FromPoint(xImage.Size.Width)
+                If pdfDocument.Pages(idx).Height.Point < xImage.Size.Height Then pdfDocument.Pages(idx).Height = PdfSharp.Drawing.XUnit.FromPoint(xImage.Size.Height)
                 xGraph.DrawImage(xImage, 0, 0, xImage.Size.Width, xImage.Size.Height)
                 xImage.Dispose()
                 xGraph.Dispose()
@@ -478,8 +478,8 @@ Public Class PdfLib
                 ' scaleFactor is used as a plain multiplier, not as a percentage. On a 595 x 842
                 ' page, 0.5 draws the content in a 297.5 x 421 rectangle anchored at the top-left
                 ' corner. The page itself keeps its original size.
-                width = page.Width.Point * Convert.ToDouble((scaleFactor))
-                height = page.Height.Point * Convert.ToDouble((scaleFactor))
+                width = page.Width.Point * Convert.ToDouble(scaleFactor)
+                height = page.Height.Point * Convert.ToDouble(scaleFactor)
 
                 dest_rect = New PdfSharp.Drawing.XRect(0, 0, width, height)
 
@@ -497,8 +497,7 @@ Public Class PdfLib
             Throw
         Finally
             If form IsNot Nothing Then
-                ' The form is released through its XImage base type.
-                CType(form, PdfSharp.Drawing.XImage).Dispose()
+                form.Dispose()
             End If
             If pdfDocument IsNot Nothing Then
                 pdfDocument.Close()
@@ -517,7 +516,7 @@ Public Class PdfLib
     End Sub
 
     ''' <summary>
-    ''' Metodo per convertire un TIFF Multipagına in un documento PDF
+    ''' Metodo per convertire un TIFF Multipagina in un documento PDF
     ''' </summary>
     ''' <param name="tiffFileName"> Percorso file TIFF</param>
     ''' <param name="pdfPath"> Percorso file PDF di destinazione</param>
